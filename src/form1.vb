@@ -10,8 +10,6 @@ Imports System.IO
 
 Public Class form1
 
-    Public Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal AppName As String, ByVal KeyName As String, ByVal keydefault As String, ByVal ReturnString As String, ByVal NumBytes As Integer, ByVal FileName As String) As Integer
-    Public Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal AppName As String, ByVal KeyName As String, ByVal lpString As String, ByVal FileName As String) As Integer
     ''' <summary>
     ''' Reads one key into a 256-character buffer and keeps the text before the first null. A
     ''' missing key returns "", and the CInt calls on that throw.
@@ -415,7 +413,7 @@ Public Class form1
 
     Private Sub Restart()
 
-        Shell(sPath & "\" & "ODpattern.exe", AppWinStyle.NormalFocus)
+        Shell(Path.Combine(sPath, "ODpattern.exe"), AppWinStyle.NormalFocus)
         Environment.Exit(Environment.ExitCode)
     End Sub
 
