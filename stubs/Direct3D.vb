@@ -95,15 +95,11 @@ Namespace Microsoft.DirectX.Direct3D
             Public Shared ReadOnly Format As VertexFormats = VertexFormats.Transformed
             Public X As Single
             Public Y As Single
-            Public Z As Single
-            Public Rhw As Single
             Public Color As Integer
 
             Public Sub New(ByVal xvalue As Single, ByVal yvalue As Single, ByVal zvalue As Single, ByVal rhwvalue As Single, ByVal c As Integer)
                 X = xvalue
                 Y = yvalue
-                Z = zvalue
-                Rhw = rhwvalue
                 Color = c
             End Sub
         End Structure

@@ -22,12 +22,12 @@ Public Class PatternRun
         Program = Process.Start(start)
     End Sub
 
-    Public Shared Function Condition(ByVal start As Integer, ByVal od As Integer, ByVal target As Integer, ByVal odl As Integer, ByVal color As Integer, ByVal time As Integer) As String
-        Return String.Format("[Condition]{0}Start={1}{0}OD={2}{0}Target={3}{0}ODL={4}{0}Color={5}{0}Time={6}{0}", vbLf, start, od, target, odl, color, time)
+    Public Shared Function Condition(ByVal start As Integer, ByVal od As Integer, ByVal target As Integer, ByVal odl As Integer, ByVal color As Integer) As String
+        Return String.Format("[Condition]{0}Start={1}{0}OD={2}{0}Target={3}{0}ODL={4}{0}Color={5}{0}Time=100{0}", vbLf, start, od, target, odl, color)
     End Function
 
-    Public Shared Function Location(ByVal x As Integer, ByVal y As Integer, ByVal xsize As Integer, ByVal ysize As Integer) As String
-        Return String.Format("[Condition]{0}X={1}{0}Y={2}{0}Xsize={3}{0}Ysize={4}{0}Judge=0{0}", vbLf, x, y, xsize, ysize)
+    Public Shared Function Location(ByVal x As Integer, ByVal y As Integer) As String
+        Return String.Format("[Condition]{0}X={1}{0}Y={2}{0}Xsize=400{0}Ysize=300{0}Judge=0{0}", vbLf, x, y)
     End Function
 
     ''' <summary>Polls until the check holds, for 30 seconds at the most.</summary>

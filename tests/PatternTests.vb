@@ -6,14 +6,14 @@ Public Class PatternTests
 
     <Fact>
     Public Sub StartOpensTheWindowAtSettingloPlaceAndSize()
-        Using run As New PatternRun(PatternRun.Condition(64, 255, 192, 0, 0, 100), PatternRun.Location(200, 150, 400, 300))
+        Using run As New PatternRun(PatternRun.Condition(64, 255, 192, 0, 0), PatternRun.Location(200, 150))
             AssertPlace(PatternRun.Geometry(PatternRun.Window()), 200, 150)
         End Using
     End Sub
 
     ''' <summary>
     ''' The client area sits inside the window manager's frame, whose corner is at x, y; both are
-    ''' within the size of 400 by 300 that the tests give.
+    ''' within the size of 400 by 300 that PatternRun.Location gives.
     ''' </summary>
     Private Shared Sub AssertPlace(ByVal place As Rectangle, ByVal x As Integer, ByVal y As Integer)
         Assert.InRange(place.X, x, x + 10)
@@ -24,7 +24,7 @@ Public Class PatternTests
 
     <Fact>
     Public Sub PatternShowsStartAndTargetOnTheNamedChannel()
-        Using run As New PatternRun(PatternRun.Condition(40, 255, 200, 0, 2, 100), PatternRun.Location(100, 100, 400, 300))
+        Using run As New PatternRun(PatternRun.Condition(40, 255, 200, 0, 2), PatternRun.Location(100, 100))
             Dim place As Rectangle = PatternRun.Geometry(PatternRun.Window())
             Dim seen As New HashSet(Of Color)
             Assert.True(PatternRun.Poll(Function()
@@ -36,12 +36,12 @@ Public Class PatternTests
 
     <Fact>
     Public Sub ReloadShowsTheRewrittenSetting()
-        Using run As New PatternRun(PatternRun.Condition(200, 200, 200, 200, 1, 100), PatternRun.Location(100, 100, 400, 300))
+        Using run As New PatternRun(PatternRun.Condition(200, 200, 200, 200, 1), PatternRun.Location(100, 100))
             Dim place As Rectangle = PatternRun.Geometry(PatternRun.Window())
             Assert.True(PatternRun.Poll(Function() PatternRun.Pixel(place) = Color.FromArgb(200, 0, 0)))
             Dim setting As String = Path.Combine(run.Folder, "Setting.ini")
             Dim written As Date = File.GetLastWriteTime(setting)
-            File.WriteAllText(setting, PatternRun.Condition(100, 100, 100, 100, 3, 100))
+            File.WriteAllText(setting, PatternRun.Condition(100, 100, 100, 100, 3))
             File.SetLastWriteTime(setting, written.AddSeconds(61))
             Assert.True(PatternRun.Poll(Function() PatternRun.Pixel(place) = Color.FromArgb(0, 0, 100)))
         End Using
@@ -49,7 +49,7 @@ Public Class PatternTests
 
     <Fact>
     Public Sub RecordSavesTheMovedPlaceAndRestartsThere()
-        Using run As New PatternRun(PatternRun.Condition(64, 255, 192, 0, 0, 100), PatternRun.Location(100, 100, 400, 300))
+        Using run As New PatternRun(PatternRun.Condition(64, 255, 192, 0, 0), PatternRun.Location(100, 100))
             Dim window As String = PatternRun.Window()
             PatternRun.Tool("xdotool", "windowmove " & window & " 300 250")
             Assert.True(PatternRun.Poll(Function() PatternRun.Geometry(window).X >= 300))
@@ -72,7 +72,7 @@ Public Class PatternTests
 
     <Fact>
     Public Sub ClosingTheWindowEndsTheProgram()
-        Using run As New PatternRun(PatternRun.Condition(64, 255, 192, 0, 0, 100), PatternRun.Location(100, 100, 400, 300))
+        Using run As New PatternRun(PatternRun.Condition(64, 255, 192, 0, 0), PatternRun.Location(100, 100))
             PatternRun.Window()
             PatternRun.Tool("wmctrl", "-c Pattern")
             Assert.True(PatternRun.Poll(Function() run.Program.HasExited))
@@ -82,7 +82,7 @@ Public Class PatternTests
     <Fact>
     Public Sub ColorPutsTheLevelOnItsChannelsAndAnyOtherValueLeavesBlack()
         For Each rule As Integer() In {New Integer() {0, 90, 90, 90}, New Integer() {1, 90, 0, 0}, New Integer() {2, 0, 90, 0}, New Integer() {3, 0, 0, 90}, New Integer() {4, 0, 0, 0}}
-            Using run As New PatternRun(PatternRun.Condition(90, 90, 90, 90, rule(0), 100), PatternRun.Location(100, 100, 400, 300))
+            Using run As New PatternRun(PatternRun.Condition(90, 90, 90, 90, rule(0)), PatternRun.Location(100, 100))
                 Dim place As Rectangle = PatternRun.Geometry(PatternRun.Window())
                 Dim expected As Color = Color.FromArgb(rule(1), rule(2), rule(3))
                 Assert.True(PatternRun.Poll(Function() PatternRun.Pixel(place) = expected), "Color=" & rule(0))
