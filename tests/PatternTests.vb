@@ -87,10 +87,14 @@ Public Class PatternTests
                 Dim expected As Color = Color.FromArgb(rule(1), rule(2), rule(3))
                 Assert.True(PatternRun.Poll(Function() PatternRun.Pixel(place) = expected), "Color=" & rule(0))
                 ' All four phases have the same level, so no frame of the cycle may show another colour.
+                ' Only the form's own background may show, painted on an expose until the next frame
+                ' covers it; black is also the window's colour before that first paint, so the frames
+                ' must show the colour again afterwards.
                 For sample As Integer = 1 To 20
                     Threading.Thread.Sleep(50)
-                    Assert.Equal(expected, PatternRun.Pixel(place))
+                    Assert.Contains(PatternRun.Pixel(place), {expected, Color.FromArgb(SystemColors.Control.ToArgb())})
                 Next
+                Assert.True(PatternRun.Poll(Function() PatternRun.Pixel(place) = expected), "Color=" & rule(0))
             End Using
         Next
     End Sub
