@@ -102,9 +102,8 @@ Public Class form1
         sInputInifile = sPath & "\" & "Setting.ini"
         Dim tempstring As String
         tempstring = CStr(File.GetLastWriteTime(sInputInifile))
-        ' Only the text from the 19th character on is compared. Which part of the time that is
-        ' depends on the culture's date format.
-        shortstring = Mid(tempstring, 19, 20)
+        ' The whole text of the write time, date and time to the second, is compared.
+        shortstring = tempstring
 
     End Sub
 
@@ -293,7 +292,7 @@ Public Class form1
         ' Vertices 0 to 2 and 3 to 5 each form one triangle. Together they cover the window from
         ' 0,0 to Width,Height.
         Dim grapharia() As CustomVertex.TransformedColored = New  _
-        CustomVertex.TransformedColored(6) {}
+        CustomVertex.TransformedColored(5) {}
 
         grapharia(0) = New CustomVertex.TransformedColored( _
        0.0F, 0.0F, 0.0F, 1.0F, Color.FromArgb(Start1, Start2, Start3).ToArgb)
@@ -314,7 +313,7 @@ Public Class form1
 
     Public Sub creat_vertxbufferO()
         Dim grapharia() As CustomVertex.TransformedColored = New _
-    CustomVertex.TransformedColored(6) {}
+    CustomVertex.TransformedColored(5) {}
 
         grapharia(0) = New CustomVertex.TransformedColored( _
        0.0F, 0.0F, 0.0F, 1.0F, Color.FromArgb(OD1, OD2, OD3).ToArgb)
@@ -334,7 +333,7 @@ Public Class form1
     End Sub
     Public Sub creat_vertxbufferT()
     Dim grapharia() As CustomVertex.TransformedColored = New _
-    CustomVertex.TransformedColored(6) {}
+    CustomVertex.TransformedColored(5) {}
 
         grapharia(0) = New CustomVertex.TransformedColored( _
        0.0F, 0.0F, 0.0F, 1.0F, Color.FromArgb(Target1, Target2, Target3).ToArgb)
@@ -353,7 +352,7 @@ Public Class form1
     End Sub
     Public Sub creat_vertxbufferOL()
     Dim grapharia() As CustomVertex.TransformedColored = New _
-    CustomVertex.TransformedColored(6) {}
+    CustomVertex.TransformedColored(5) {}
 
         grapharia(0) = New CustomVertex.TransformedColored( _
        0.0F, 0.0F, 0.0F, 1.0F, Color.FromArgb(ODL1, ODL2, ODL3).ToArgb)

@@ -107,12 +107,17 @@ Namespace Microsoft.DirectX.Direct3D
 
     Public Class VertexBuffer
         Friend Vertices As CustomVertex.TransformedColored() = {}
+        Private ReadOnly size As Integer
 
         Public Sub New(ByVal typeVertexType As Type, ByVal numVerts As Integer, ByVal device As Device, ByVal usage As Usage, ByVal vertexFormat As VertexFormats, ByVal pool As Pool)
+            size = numVerts
         End Sub
 
+        ''' <summary>Takes the vertices, at most as many as the buffer was created for.</summary>
         Public Sub SetData(ByVal data As Object, ByVal lockAtOffset As Integer, ByVal flags As LockFlags)
-            Vertices = CType(data, CustomVertex.TransformedColored())
+            Dim given As CustomVertex.TransformedColored() = CType(data, CustomVertex.TransformedColored())
+            If given.Length > size Then Throw New ArgumentException("The data holds more vertices than the buffer.")
+            Vertices = given
         End Sub
     End Class
 

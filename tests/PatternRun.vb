@@ -18,7 +18,6 @@ Public Class PatternRun
         File.WriteAllText(Path.Combine(Folder, "Settinglo.ini"), settinglo)
         Dim start As New ProcessStartInfo("mono", """" & Path.Combine(Folder, "ODpattern.exe") & """") With {.UseShellExecute = False}
         start.EnvironmentVariables("MONO_IOMAP") = "all"
-        start.EnvironmentVariables("LANG") = "zh_TW.UTF-8"
         Program = Process.Start(start)
     End Sub
 

@@ -44,6 +44,10 @@ Public Class PatternTests
             File.WriteAllText(setting, PatternRun.Condition(100, 100, 100, 100, 3))
             File.SetLastWriteTime(setting, written.AddSeconds(61))
             Assert.True(PatternRun.Poll(Function() PatternRun.Pixel(place) = Color.FromArgb(0, 0, 100)))
+            ' Written ten minutes after that, the time's text differs only in its minutes.
+            File.WriteAllText(setting, PatternRun.Condition(100, 100, 100, 100, 2))
+            File.SetLastWriteTime(setting, written.AddSeconds(61).AddMinutes(10))
+            Assert.True(PatternRun.Poll(Function() PatternRun.Pixel(place) = Color.FromArgb(0, 100, 0)))
         End Using
     End Sub
 
