@@ -37,7 +37,7 @@ Public Class form1
     Dim testout As Boolean
     Dim judge As Integer
     Dim Colorjudge As Integer
-    Dim shortstring As String
+    Dim writetime As String
     Dim Xlo As Integer
     Dim Ylo As Integer
     Dim Xsi As Integer
@@ -100,10 +100,8 @@ Public Class form1
     End Sub
     Private Sub filetime()
         sInputInifile = sPath & "\" & "Setting.ini"
-        Dim tempstring As String
-        tempstring = CStr(File.GetLastWriteTime(sInputInifile))
         ' The whole text of the write time, date and time to the second, is compared.
-        shortstring = tempstring
+        writetime = CStr(File.GetLastWriteTime(sInputInifile))
 
     End Sub
 
@@ -131,9 +129,9 @@ Public Class form1
         Dim refreshrate As String
         refreshrate = String.Format("{0}" & vbLf, pxldisplayMode.RefreshRate)
 
-        Dim temp As String
+        Dim loadedwritetime As String
         filetime()
-        temp = shortstring
+        loadedwritetime = writetime
         getparameter()
         Dim Repeatnum As Integer
         ' Frames per phase is Time over the frame period. Example: 100 ms at 60 Hz is 100 / 16.67
@@ -218,7 +216,7 @@ Public Class form1
 
             ' A reload calls form_load again, and that call's own endless loop takes over, so
             ' control never comes back here.
-            If shortstring <> temp Then
+            If writetime <> loadedwritetime Then
                 System.Threading.Thread.Sleep(100)
                 getparameter()
                 form_load()
