@@ -126,9 +126,6 @@ Public Class form1
         ' created on every reload.
         buffer = New VertexBuffer(GetType(CustomVertex.TransformedColored), 6, device, 0, CustomVertex.TransformedColored.Format, Pool.Managed)
 
-        Dim refreshrate As String
-        refreshrate = String.Format("{0}" & vbLf, pxldisplayMode.RefreshRate)
-
         Dim loadedwritetime As String
         filetime()
         loadedwritetime = writetime
@@ -137,7 +134,7 @@ Public Class form1
         ' Frames per phase is Time over the frame period. Example: 100 ms at 60 Hz is 100 / 16.67
         ' = 6 frames. The result is rounded to an Integer. A reported refresh rate of 0 gives 0,
         ' which leaves only the single OD and ODL frames.
-        Repeatnum = Time / (1000 / CDbl(refreshrate))
+        Repeatnum = Time / (1000 / pxldisplayMode.RefreshRate)
         Dim startcolor As Integer
         Dim ODcolor As Integer
         Dim Targetcolor As Integer
