@@ -15,20 +15,18 @@ Public Class form1
     ''' missing key returns "", and the CInt calls on that throw.
     ''' </summary>
     Public Function CTGetProfileString(ByVal sConfigFileName As String, ByVal sSection As String, ByVal sKey As String) As String
-        Dim iCount As Integer
         Dim sReturnString As String
         Dim sDefaultString As String
         sReturnString = Space(256)
         sDefaultString = ""
 
-        iCount = GetPrivateProfileString(sSection, sKey, sDefaultString, sReturnString, 256, sConfigFileName)
+        GetPrivateProfileString(sSection, sKey, sDefaultString, sReturnString, 256, sConfigFileName)
         CTGetProfileString = Mid(sReturnString, 1, InStr(sReturnString, Chr(0)) - 1)
 
     End Function
 
     Public Sub CTSaveProfileString(ByVal sConfigFileName As String, ByVal sSection As String, ByVal sKey As String, ByVal sValue As String)
-        Dim iCount As Integer
-        iCount = WritePrivateProfileString(sSection, sKey, sValue, sConfigFileName)
+        WritePrivateProfileString(sSection, sKey, sValue, sConfigFileName)
     End Sub
 
     Dim sInputInifile As String
