@@ -122,7 +122,7 @@ Public Class form1
         Dim pxldisplayMode As Microsoft.DirectX.Direct3D.DisplayMode = Manager.Adapters.Default.CurrentDisplayMode
         ' Holds six vertices, which make two triangles covering the window. A new buffer is
         ' created on every reload.
-        buffer = New VertexBuffer(GetType(CustomVertex.TransformedColored), 6, device, 0, CustomVertex.TransformedColored.Format, Pool.Managed)
+        buffer = New VertexBuffer(GetType(CustomVertex.TransformedColored), 6, device, Usage.None, CustomVertex.TransformedColored.Format, Pool.Managed)
 
         Dim loadedwritetime As String
         filetime()
