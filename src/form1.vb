@@ -416,7 +416,7 @@ Public Class form1
         Application.Exit()
     End Sub
     '終了の処理（終了時にプログラムを終了させる)
-    Private Sub test(sender As Object, e As EventArgs) Handles MyBase.Closed
+    Private Sub form1_Closed(sender As Object, e As EventArgs) Handles MyBase.Closed
         '強制的にEnd処理を終了せる
         Environment.Exit(Environment.ExitCode)
         Application.Exit()
